@@ -80,6 +80,7 @@ Public Class ProgramTests
         File.WriteAllText(full, text)
         Return full
     End Function
+
     <Fact>
     Public Sub ConsoleModeConvertsTheFileAndKeepsTheOriginal()
         Dim original = "a {" & vbTab & "color:   red;  }" & vbCrLf & vbTab & " b" & vbTab & vbTab & "{x:1}  " & vbCrLf
