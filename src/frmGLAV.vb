@@ -15,6 +15,7 @@ Public Class frmGLAV
         If result = DialogResult.OK Then
             ' если выбраны файлу и нажата кнопка 'ОК'
             btnOPEN.Text = "Ждите..." 'смена вывода надписи на кнопке
+            System.Windows.Forms.Application.DoEvents() 'перерисовка кнопки до обработки файлов
             Dim FILE As String
             For Each FILE In dlgOPEN.FileNames
                 ' обработка каждого выбранного файла
@@ -157,10 +158,13 @@ Public Class frmGLAV
         Rename(FILE2, FILE1) 'file2 получает имя file1
         Exit Sub ' standartniy vihod
 ' Any error ends the whole process, and in dialog mode the remaining selected files are skipped.
-' No message is shown in command-line mode because COT is set there.
+' In command-line mode (COT is set) the message goes to standard error and the exit code is 1.
 L0:     'processing ошибок
         If COT = "" Then
             MsgBox("Ошибка выполнения, проблема с файлами", MsgBoxStyle.Critical)
+        Else
+            Console.Error.WriteLine("Ошибка выполнения, проблема с файлами")
+            Environment.Exit(1)
         End If
         End
     End Sub

@@ -107,7 +107,9 @@ Public Class ProgramTests
     Public Sub MoreThan99999LinesIsAnErrorThatLeavesTheFile()
         Dim text = String.Join(vbLf, Enumerable.Range(1, 100000)) & vbLf
         Dim htm = Created("big.htm", text)
-        Assert.True(RunProgram(htm).WaitForExit(30000))
+        Dim console = RunProgram(htm)
+        Assert.True(console.WaitForExit(30000))
+        Assert.Equal(1, console.ExitCode)
         Dim program = RunProgram()
         Choose(htm)
         Click("OK")
@@ -119,9 +121,11 @@ Public Class ProgramTests
     <Fact>
     Public Sub OpenConvertsEveryPickedFile()
         Dim css = Created("a.css", " a" & vbTab & "{ }" & vbLf & "b" & vbLf)
-        Dim js = Created("b.js", "x  =  1;" & vbLf & vbTab & "y()" & vbLf)
+        ' The long run of spaces keeps the program busy long enough to see the waiting caption.
+        Dim js = Created("b.js", "x" & Space(50000) & "=  1;" & vbLf & vbTab & "y()" & vbLf)
         RunProgram()
         Choose(css, js)
+        WaitForWindow("Ждите...")
         Assert.True(WaitFor(Function() File.Exists(js & ".bak")))
         WaitForWindow("Загрузить файлы")
         Assert.Equal("a { } b", File.ReadAllText(css))
