@@ -34,7 +34,7 @@ Public Class frmGLAV
     Public Sub New()
         MyBase.New()
         InitializeComponent()
-        ' Analiz komandnoi stroki
+        ' анализ командной строки
         AnalizKomStroki()
         ' если файл указан в командной строке, обрабатываем его и завершаем работу
         If FILE1 <> "" Then
@@ -43,7 +43,7 @@ Public Class frmGLAV
             IzmenIma()
             End
         End If
-        ' inache инициализируем базовые параметры диалогового окна
+        ' иначе инициализируем базовые параметры диалогового окна
         InitializeOpenFileDialog()
     End Sub
 
@@ -156,10 +156,10 @@ Public Class frmGLAV
         End If
         Rename(FILE1, FILE3) 'файл file1 получаем имя file3
         Rename(FILE2, FILE1) 'file2 получает имя file1
-        Exit Sub ' standartniy vihod
+        Exit Sub ' стандартный выход
 ' Any error ends the whole process, and in dialog mode the remaining selected files are skipped.
 ' In command-line mode (COT is set) the message goes to standard error and the exit code is 1.
-L0:     'processing ошибок
+L0:     'обработка ошибок
         If COT = "" Then
             MsgBox("Ошибка выполнения, проблема с файлами", MsgBoxStyle.Critical)
         Else
