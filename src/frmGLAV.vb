@@ -79,7 +79,7 @@ Public Class frmGLAV
         For J = 1 To I
             LIN = LINS(J)
             Do
-                J1 = InStr(1, LIN, Chr(9), CompareMethod.Binary)
+                J1 = InStr(1, LIN, vbTab, CompareMethod.Binary)
                 If J1 > 0 Then
                     ' Tabs become spaces before the double-space pass, so mixed runs of tabs and
                     ' spaces also collapse to one space.
