@@ -69,8 +69,7 @@ Public Class frmGLAV
             ' Lines are stored from index 1, so at most 99999 lines fit. A longer file raises an
             ' error that IzmenIma's handler catches.
             I = I + 1
-            LIN = LineInput(ChN)
-            LINS(I) = LIN
+            LINS(I) = LineInput(ChN)
         Loop
         FileClose(ChN)
         '----------- убираем табуляции
